@@ -1,0 +1,229 @@
+#Region ".Net Class"
+Imports System.IO
+Imports System.Net
+Imports System.ComponentModel
+Imports System.Security.Cryptography
+Imports System.ServiceProcess
+
+
+Imports System.Timers
+
+#End Region
+
+#Region "Application"
+Imports Zalbenor.Application.CHPcManager.Zalbenor.Library
+Imports Zalbenor.Application.CHPcManager.Zalbenor
+#End Region
+
+Public Class UpdateProcess
+#Region "Work"
+
+
+    Private WithEvents _CHx As Zalbenor.Communications.CHx
+
+    Private WithEvents _WorkTimer As WorkTimer
+    Private _IsWork As Boolean
+
+    Private Motherboard As String
+    Private DownloadItem As String
+    Private Timer As System.Timers.Timer
+    Private DataTotalSize As Integer
+    Private DataCurrentIndex As Integer
+    Private Crash As Boolean
+    Private _MotherboardInfo As Zalbenor.DeviveInformation.MotherboardInfo
+
+    Public SelectMotherboard As String
+    Public SelectArea As String
+
+    Public SystemId As String
+    Public SystemPassword As String
+    Public UserId As String
+    Public UserPassword As String
+    Public Server As Integer
+    Public PortName As String
+
+    Public Event SearchPort(ByVal pPortName As String)
+    Public Event WorkStatus(ByVal pMessage As String)
+    Public Event WorkPercent(ByVal pPercent As Int16)
+    Public Event Working()
+    Public Event WorkComplite(ByVal ex As Exception)
+
+    Public ReadOnly Property IsWork() As Boolean
+        Get
+            Return _IsWork
+        End Get
+    End Property
+
+#End Region
+
+#Region "Download"
+    'HTTP Server Host
+    Private _Url As String
+    Private _Url_Localhost As String
+    Private WithEvents _Client As Zalbenor.Client.Download.ClientDownload
+    Private WithEvents _Clients As Zalbenor.Client.Download.ClientDownloadCollection
+    Private _UrlParamaters As String
+    Private WithEvents _DownloadTimer As System.Timers.Timer
+
+    Private Function GetServer(ByVal pItemName As String) As Uri
+        ' The format string must take the item, user, system and motherboard values as
+        ' placeholders 0 to 5, in this order.
+        Dim wParamaters As String = String.Format(_UrlParamaters, pItemName, UserId, UserPassword, SystemId, SystemPassword, Motherboard)
+        Return New Uri(String.Format("{0}?{1}", _Url_Localhost, wParamaters))
+    End Function
+
+    ''' <summary>
+    ''' Bytes 4 to 7 hold the version as characters, after the four-byte count. Data shorter than
+    ''' eight bytes gives an empty string.
+    ''' </summary>
+    Private Function GetDbgVersion(ByVal pData() As Byte) As String
+        Try
+            Dim wVersion As String = ""
+
+            'Fw上的版本
+            For I As Integer = 4 To 7
+                wVersion = wVersion & Chr(pData(I))
+            Next
+
+            Return wVersion
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    Private Function CheckDataAmount(ByVal pItem As String, ByVal pData() As Byte) As Boolean
+        Try
+
+            Select Case pItem
+                ' Driver data must fill whole 512-byte blocks. For example, 1024 bytes passes and
+                ' 1000 fails. Any item other than DRV or DBG returns False.
+                Case "DRV" : If pData.Length Mod 512 = 0 Then Return True
+
+                Case "DBG"
+                    '檢查資料量
+                    Dim wAmount As String = ""
+                    For I As Short = 0 To 3
+                        Dim wHex As String = pData(I).ToString("X2")
+                        wAmount = wAmount & wHex
+                    Next
+                    wAmount = Convert.ToInt64(wAmount, 16)
+
+                    ' The first four bytes are a big-endian record count. For example, 00 00 00 0A
+                    ' gives 10, so the data must be (10 + 2) * 16 = 192 bytes long.
+                    If Val(wAmount) = (pData.Length / 16) - 2 Then Return True
+            End Select
+
+            Return False
+        Catch ex As Exception
+            ' Data shorter than four bytes, or any other error, counts as a failed check rather
+            ' than raising.
+            Return False
+        End Try
+    End Function
+
+#End Region
+
+#Region "Constructor"
+
+    Private Sub GPSFlash()
+        Dim wStream As FileStream = Nothing
+        Dim wStreamWriter As StreamWriter = Nothing
+        Try
+            Dim wFolder As String = String.Format("{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Resources.TXT_Title)
+            Dim wDirInfo As New IO.DirectoryInfo(wFolder)
+
+            If wDirInfo.Exists Then
+                ' The folder is removed with its contents, so no file from an earlier run
+                ' survives.
+                wDirInfo.Delete(True)
+            End If
+
+            wDirInfo.Create()
+            ' This replaces every attribute with Hidden only.
+            wDirInfo.Attributes = IO.FileAttributes.Hidden
+
+            Dim wFileInfo As New IO.FileInfo(String.Format("{0}\{1}.bin", wFolder, SelectMotherboard))
+            If wFileInfo.Exists Then
+                wFileInfo.Delete()
+            End If
+            ' The empty file's stream is closed at once so the file is not held open.
+            wFileInfo.Create().Close()
+            wFileInfo.Attributes = IO.FileAttributes.Hidden
+
+            wStream = New FileStream(String.Format("{0}\{1}", wFolder, "SiRFFlashCL.exe"), FileMode.Create, FileAccess.Write)
+            wStream.Write(My.Resources.SiRFFlashCL, 0, My.Resources.SiRFFlashCL.Length)
+            wStream.Close()
+
+            wStream = New FileStream(String.Format("{0}\{1}", wFolder, "detect.bin"), FileMode.Create, FileAccess.Write)
+            wStream.Write(My.Resources.detect, 0, My.Resources.detect.Length)
+            wStream.Close()
+
+            wStream = New FileStream(String.Format("{0}\{1}", wFolder, "generic.bin"), FileMode.Create, FileAccess.Write)
+            wStream.Write(My.Resources.generic, 0, My.Resources.generic.Length)
+            wStream.Close()
+            wStream.Dispose()
+
+            ' Encoding.Default is the system ANSI code page.
+            wStreamWriter = New StreamWriter(String.Format("{0}\{1}", wFolder, "chiplist.txt"), False, System.Text.Encoding.Default)
+            wStreamWriter.Write(My.Resources.chiplist)
+            wStreamWriter.Close()
+            wStreamWriter.Dispose()
+        Catch ex As Exception
+            If wStream IsNot Nothing Then
+                wStream.Close()
+            End If
+
+            If wStreamWriter IsNot Nothing Then
+                wStreamWriter.Close()
+            End If
+        End Try
+    End Sub
+
+
+    Private Sub Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+        ' Reports the current index first, so the first tick shows the starting index before it
+        ' advances.
+        _CHx_Wirtting("DBG", DataCurrentIndex, DataTotalSize)
+
+        DataCurrentIndex += 1
+    End Sub
+#End Region
+
+#Region "CHx Process"
+
+    Private Sub _CHx_Wirtting(ByVal pDataSource As String, ByVal pCurrentSize As Long, ByVal pTotalSize As Long)
+        ' The assignment rounds to Integer. For example, 1 of 3 gives 33.33, which becomes 33.
+        Dim wPercent As Integer = pCurrentSize / pTotalSize * 100
+        Dim wWorkString As String = ""
+
+        ' The source is matched without regard to case. An unknown source gives an empty label,
+        ' but the percent is still raised.
+        Select Case UCase(pDataSource)
+            Case "DRV" : wWorkString = "驅動更新中 ..."
+            Case "DBG" : wWorkString = "座標資料更新中 ..."
+        End Select
+
+        ' The timer keeps advancing the index, so it can pass the total. This clamp keeps the
+        ' status text and percent at 100 or below.
+        If wPercent > 100 Then wPercent = 100
+
+        RaiseEvent WorkStatus(String.Format("{0} {1}%", wWorkString, wPercent))
+        RaiseEvent WorkPercent(wPercent)
+    End Sub
+
+    Private Sub _CHx_Writing(ByVal pItem As Zalbenor.Communications.DataItem, ByVal pWritedBytes As Long, ByVal pTotalBytes As Long) Handles _CHx.Writing
+        _CHx_Wirtting(pItem.ToString, pWritedBytes, pTotalBytes)
+    End Sub
+
+
+#End Region
+
+#Region "Clients"
+
+    Private Sub _Client_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles _Client.DownloadProgressChanged
+        Dim wClient As Zalbenor.Client.Download.ClientDownload = CType(sender, Zalbenor.Client.Download.ClientDownload)
+    End Sub
+
+#End Region
+
+End Class
