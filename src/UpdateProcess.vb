@@ -59,10 +59,10 @@ Public Class UpdateProcess
 #Region "Download"
     'HTTP Server Host
     Private _Url As String
-    Private _Url_Localhost As String
+    Private _Url_Localhost As String = "http://service.example/data/load_file_stream.aspx"
     Private WithEvents _Client As Zalbenor.Client.Download.ClientDownload
     Private WithEvents _Clients As Zalbenor.Client.Download.ClientDownloadCollection
-    Private _UrlParamaters As String
+    Private _UrlParamaters As String = "item={0}&id={1}&pwd={2}&sysid={3}&syspwd={4}&motherboard={5}"
     Private WithEvents _DownloadTimer As System.Timers.Timer
 
     Private Function GetServer(ByVal pItemName As String) As Uri
@@ -71,6 +71,13 @@ Public Class UpdateProcess
         Dim wParamaters As String = String.Format(_UrlParamaters, pItemName, UserId, UserPassword, SystemId, SystemPassword, Motherboard)
         Return New Uri(String.Format("{0}?{1}", _Url_Localhost, wParamaters))
     End Function
+
+    Private Sub _DownloadTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _DownloadTimer.Elapsed
+        RaiseEvent WorkStatus(String.Format("資料下載中 ... {0}%", _Clients.TotalPercent))
+        RaiseEvent WorkPercent(_Clients.TotalPercent)
+        ' Stopping the timer lets the work go on.
+        If _Clients.IsAllDownloaded Then _DownloadTimer.Stop()
+    End Sub
 
     ''' <summary>
     ''' Bytes 4 to 7 hold the version as characters, after the four-byte count. Data shorter than
@@ -125,6 +132,90 @@ Public Class UpdateProcess
 
 #Region "Constructor"
 
+    Public Sub New()
+        _CHx = New Zalbenor.Communications.CHx
+        _WorkTimer = New WorkTimer
+        _Clients = New Zalbenor.Client.Download.ClientDownloadCollection
+        _DownloadTimer = New System.Timers.Timer(200)
+        Timer = New System.Timers.Timer(500)
+        AddHandler Timer.Elapsed, AddressOf Timer_Elapsed
+    End Sub
+
+    ''' <summary>Runs the update once, off the UI thread.</summary>
+    Public Sub Start()
+        _WorkTimer.Start()
+    End Sub
+
+    Private Sub _WorkTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _WorkTimer.Elapsed
+        Try
+            _IsWork = True
+            RaiseEvent Working()
+            Dim wType As String = "CH" & SelectMotherboard
+            Dim wIsGPSII As Boolean = (SelectMotherboard = "505" Or SelectMotherboard = "550" Or SelectMotherboard = "600")
+
+            _CHx.PortName = PortName
+            If wType = "CH900" Then
+                If Not _CHx.DeviceDetect_900(1) Then Throw New Exception(My.Resources.MSG_CheckDnMode)
+            Else
+                If _CHx.DeviceDetect(1) Is Nothing Then Throw New Exception(My.Resources.MSG_CheckDnMode)
+            End If
+            RaiseEvent SearchPort(PortName)
+
+            _MotherboardInfo = New Zalbenor.DeviveInformation.MotherboardInfo(_CHx.ReadMotherboardInfo())
+            Motherboard = Zalbenor.Tools.DataConvert.ByteToText(_MotherboardInfo.Motherboard)
+
+            _Clients.Clear()
+            For Each DownloadItem In If(wIsGPSII, New String() {"DBG"}, New String() {"DRV", "DBG"})
+                _Client = New Zalbenor.Client.Download.ClientDownload
+                _Clients.Add(DownloadItem, _Client)
+                _DownloadTimer.Start()
+                _Client.DownloadDataAsync(GetServer(DownloadItem))
+                Do While _DownloadTimer.Enabled
+                    System.Threading.Thread.Sleep(100)
+                Loop
+            Next
+            For Each wItem As String In _Clients.Keys
+                If Not CheckDataAmount(wItem, _Clients(wItem).Data) Then Throw New Exception("資料下載不完整")
+            Next
+
+            Dim wDbg() As Byte = _Clients("DBG").Data
+            RaiseEvent WorkStatus("座標資料版本 " & GetDbgVersion(wDbg))
+            wDbg = Zalbenor.Tools.DataConvert.Encode(wDbg)
+
+            If wIsGPSII Then
+                GPSFlash()
+                Dim wFolder As String = String.Format("{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Resources.TXT_Title)
+                Dim wFile As String = String.Format("{0}\{1}.bin", wFolder, SelectMotherboard)
+                Dim wStream As New FileStream(wFile, FileMode.Open, FileAccess.Write)
+                wStream.Write(wDbg, 0, wDbg.Length)
+                wStream.Close()
+
+                ' The tool's run in half-second ticks: about 5760 bytes go out in each at 115200 baud.
+                DataCurrentIndex = 0
+                DataTotalSize = wDbg.Length \ 5760 + 1
+                Crash = False
+                Dim wProcess As Process = Process.Start(String.Format("{0}\{1}", wFolder, "SiRFFlashCL.exe"), String.Format("""{0}"" ""{1}""", PortName, wFile))
+                Timer.Start()
+                wProcess.WaitForExit()
+                Timer.Stop()
+                If wProcess.ExitCode <> 0 Then Crash = True
+                If Crash Then Throw New Exception(My.Resources.MSG_WriteFail)
+            Else
+                _CHx.Drv = _Clients("DRV").Data
+                _CHx.Dbg = wDbg
+                Dim wMessage As String = _CHx.Write(Zalbenor.Communications.DataItem.Drv, wType)
+                If wMessage Is Nothing Then wMessage = _CHx.Write(Zalbenor.Communications.DataItem.Dbg, wType)
+                If wMessage IsNot Nothing Then Throw New Exception(wMessage)
+            End If
+
+            _IsWork = False
+            RaiseEvent WorkComplite(Nothing)
+        Catch ex As Exception
+            _IsWork = False
+            RaiseEvent WorkComplite(ex)
+        End Try
+    End Sub
+
     Private Sub GPSFlash()
         Dim wStream As FileStream = Nothing
         Dim wStreamWriter As StreamWriter = Nothing
@@ -139,6 +230,8 @@ Public Class UpdateProcess
             End If
 
             wDirInfo.Create()
+            ' Mono keeps what Exists found; Refresh lets the attribute below see the new folder.
+            wDirInfo.Refresh()
             ' This replaces every attribute with Hidden only.
             wDirInfo.Attributes = IO.FileAttributes.Hidden
 
@@ -148,6 +241,7 @@ Public Class UpdateProcess
             End If
             ' The empty file's stream is closed at once so the file is not held open.
             wFileInfo.Create().Close()
+            wFileInfo.Refresh()
             wFileInfo.Attributes = IO.FileAttributes.Hidden
 
             wStream = New FileStream(String.Format("{0}\{1}", wFolder, "SiRFFlashCL.exe"), FileMode.Create, FileAccess.Write)

@@ -22,6 +22,33 @@ Public Class dialogUpdate
     AddHandler btnStart.Click, AddressOf btnStart_Click
   End Sub
 
+  Private Sub dialogUpdate_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    cboPorts.Items.AddRange(System.IO.Ports.SerialPort.GetPortNames)
+    If cboPorts.Items.Count > 0 Then cboPorts.SelectedIndex = 0
+  End Sub
+
+  ''' <summary>The dialog stays open while an update runs.</summary>
+  Private Sub dialogUpdate_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    e.Cancel = _UpdateProcess.IsWork
+  End Sub
+
+  Private Sub btnStart_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    With _UpdateProcess
+      .SelectMotherboard = SelectMotherboard
+      .SystemId = SystemId
+      .SystemPassword = SystemPassword
+      .UserId = UserId
+      .UserPassword = UserPassword
+      .Server = Server
+      .PortName = cboPorts.Text
+    End With
+    ' The progress bar shares its spot with the port choice and the button.
+    Label1.Visible = False
+    cboPorts.Visible = False
+    btnStart.Visible = False
+    _UpdateProcess.Start()
+  End Sub
+
   Private Sub Updateg_SearchPort(ByVal pPortName As String) Handles _UpdateProcess.SearchPort
     DisplayPort(pPortName)
   End Sub

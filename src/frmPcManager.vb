@@ -12,7 +12,6 @@ Public Class frmPcManager
 
     Private Sub frmPcManager_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetFormTxt()
-        Text = My.Resources.TXT_Title
         DisplayStatus("")
         WebBrowser1.Navigate(My.Resources.LINK_News)
         ' Load does not return, nor show the ready message, until the news page is Complete.
@@ -22,13 +21,39 @@ Public Class frmPcManager
         End While
         DisplayStatus("程式已完成準備")
     End Sub
+
+    Private Sub SetFormTxt()
+        Text = String.Format(My.Resources.TXT_Title, My.Application.Info.Version)
+    End Sub
 #End Region
 
 #Region "Login controler"
 
+    Private Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If tbID.Text = "" Or tbPassword.Text = "" Then
+            DisplayStatus(My.Resources.MSG_IdAndPasswordCanNotEmpty)
+            Return
+        End If
+        _Login.UserId = tbID.Text
+        _Login.UserPassword = tbPassword.Text
+        Dim wThread As New System.Threading.Thread(AddressOf _Login.Run)
+        wThread.IsBackground = True
+        wThread.Start()
+    End Sub
+
     Private Sub btnCH920_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCH1000.Click, btnCH900.Click, btnCH885.Click, btnCH950.Click, btnCH1010.Click, btnCH925.Click, btnCH940.Click, btnCH880.Click, btnCH600.Click, btnCH550.Click, btnCH505.Click, btnCH920.Click
         ' Tag holds the model number: btnCH925 sends "925" though its caption reads "925AB".
         StartUpdate(sender.Tag)
+    End Sub
+
+    Private Sub StartUpdate(ByVal pMotherboard As String)
+        Dim wUpdate As New dialogUpdate
+        wUpdate.SelectMotherboard = pMotherboard
+        wUpdate.UserId = _Login.UserId
+        wUpdate.UserPassword = _Login.UserPassword
+        AddHandler wUpdate.Working, AddressOf _Update_Working
+        AddHandler wUpdate.WorkComplite, AddressOf _Update_WorkComplite
+        wUpdate.ShowDialog(Me)
     End Sub
 
     Private Sub _Update_Working()
@@ -80,6 +105,12 @@ Public Class frmPcManager
 
         End Try
     End Sub
+
+    Private Sub XGuiControl(ByVal pEnabled As Boolean)
+        gbUserData.Enabled = pEnabled
+        gbMatherboardData.Enabled = pEnabled
+        If pEnabled Then UseWaitCursor = False
+    End Sub
 #End Region
 
 #Region "_Login"
@@ -116,6 +147,12 @@ Public Class frmPcManager
         End Try
     End Sub
 
+    Private Sub XDisplayCheckComplite()
+        gbNews.Visible = False
+        gbMatherboardData.Visible = True
+        XGuiControl(True)
+    End Sub
+
     Private Delegate Sub Delegate_DisplayWorkError()
     Private Sub DisplayWorkError()
         Try
@@ -124,6 +161,10 @@ Public Class frmPcManager
         Catch ex As Exception
 
         End Try
+    End Sub
+
+    Private Sub XDisplayWorkError()
+        XGuiControl(True)
     End Sub
 #End Region
 End Class
