@@ -34,10 +34,11 @@ Public Class UpdateProcessTests
 
     <Fact>
     Public Sub AFailedWriteEndsWithTheMessageOfCHx()
-        Dim wDevice As New TestDevice("CHMB01")
         ' The device goes away once the data is checked, before anything is written.
-        Dim wResult As Exception = RunUpdate("920", wDevice.PortName, Sub(m) If m.StartsWith("座標資料版本") Then wDevice.Dispose())
-        Assert.Equal("寫入資料大小發生錯誤!", wResult.Message)
+        Using wDevice As New TestDevice("CHMB01")
+            Dim wResult As Exception = RunUpdate("920", wDevice.PortName, Sub(m) If m.StartsWith("座標資料版本") Then wDevice.Dispose())
+            Assert.Equal("寫入資料大小發生錯誤!", wResult.Message)
+        End Using
     End Sub
 
     <Fact>
@@ -57,9 +58,10 @@ Public Class UpdateProcessTests
 
     <Fact>
     Public Sub GpsIIFlashToolFailureEndsWithWriteFail()
-        Dim wDevice As New TestDevice("CHMB01")
-        Dim wResult As Exception = RunUpdate("550", wDevice.PortName, Sub(m) If m.StartsWith("座標資料版本") Then wDevice.Dispose())
-        Assert.Equal(Program.Resources.MSG_WriteFail, wResult.Message)
+        Using wDevice As New TestDevice("CHMB01")
+            Dim wResult As Exception = RunUpdate("550", wDevice.PortName, Sub(m) If m.StartsWith("座標資料版本") Then wDevice.Dispose())
+            Assert.Equal(Program.Resources.MSG_WriteFail, wResult.Message)
+        End Using
     End Sub
 
     <Fact>
