@@ -8,7 +8,7 @@ Public Class Login
     Private pLimit As String
     '------------------------------------------------------------------------------------------------
     ' 測試區:
-    Private pUrl As String = "http://service.example/data/load_file_stream.aspx"
+    Private pUrl As String = "https://service.example/data/load_file_stream.aspx"
 
     '------------------------------------------------------------------------------------------------
     Public Event WorkStatus(ByVal pMessage As String)
@@ -36,8 +36,8 @@ Public Class Login
 
             With downloadWebClient
                 .QueryString.Add("item", "LIMIT")
-                .QueryString.Add("id", Me.UserId)
-                .QueryString.Add("pwd", Me.UserPassword)
+                .QueryString.Add("id", Uri.EscapeDataString(Me.UserId))
+                .QueryString.Add("pwd", Uri.EscapeDataString(Me.UserPassword))
 
                 For nCnt As Int16 = 1 To 2
                     '------------------------------------------------------------

@@ -59,7 +59,7 @@ Public Class UpdateProcess
 #Region "Download"
     'HTTP Server Host
     Private _Url As String
-    Private _Url_Localhost As String = "http://service.example/data/load_file_stream.aspx"
+    Private _Url_Localhost As String = "https://service.example/data/load_file_stream.aspx"
     Private WithEvents _Client As Zalbenor.Client.Download.ClientDownload
     Private WithEvents _Clients As Zalbenor.Client.Download.ClientDownloadCollection
     Private _UrlParamaters As String = "item={0}&id={1}&pwd={2}&sysid={3}&syspwd={4}&motherboard={5}"
@@ -68,7 +68,7 @@ Public Class UpdateProcess
     Private Function GetServer(ByVal pItemName As String) As Uri
         ' The format string must take the item, user, system and motherboard values as
         ' placeholders 0 to 5, in this order.
-        Dim wParamaters As String = String.Format(_UrlParamaters, pItemName, UserId, UserPassword, SystemId, SystemPassword, Motherboard)
+        Dim wParamaters As String = String.Format(_UrlParamaters, pItemName, Uri.EscapeDataString(UserId), Uri.EscapeDataString(UserPassword), SystemId, SystemPassword, Motherboard)
         Return New Uri(String.Format("{0}?{1}", _Url_Localhost, wParamaters))
     End Function
 
@@ -270,6 +270,7 @@ Public Class UpdateProcess
             If wStreamWriter IsNot Nothing Then
                 wStreamWriter.Close()
             End If
+            Throw
         End Try
     End Sub
 

@@ -14,17 +14,18 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' Runs an update as dialogUpdate's start hands it on, with the service's account, and returns
-    ''' what WorkComplite reported. pOnStatus sees each status on the work's thread.
+    ''' Runs an update as dialogUpdate's start hands it on, with an account of the service, and
+    ''' returns what WorkComplite reported. pOnStatus sees each status on the work's thread.
     ''' </summary>
-    Friend Function RunUpdate(ByVal pModel As String, ByVal pPortName As String, Optional ByVal pOnStatus As Action(Of String) = Nothing) As Exception
+    Friend Function RunUpdate(ByVal pModel As String, ByVal pPortName As String, Optional ByVal pOnStatus As Action(Of String) = Nothing,
+                              Optional ByVal pUserId As String = "demo", Optional ByVal pPassword As String = "demo123") As Exception
         Dim wUpdate As New UpdateProcess
         With wUpdate
             .SelectMotherboard = pModel
             .SystemId = ""
             .SystemPassword = ""
-            .UserId = "demo"
-            .UserPassword = "demo123"
+            .UserId = pUserId
+            .UserPassword = pPassword
             .Server = 2
             .PortName = pPortName
         End With
@@ -45,7 +46,7 @@ End Module
 
 ''' <summary>
 ''' The device stand-in on a pseudo-terminal of its own (socat), reporting the motherboard it is
-''' given; Received holds what it logged.
+''' given and answering wrongly the frames that pFaults names; Received holds what it logged.
 ''' </summary>
 Friend Class TestDevice
     Implements IDisposable
@@ -54,12 +55,12 @@ Friend Class TestDevice
     Public ReadOnly Received As New List(Of String)
     Private ReadOnly _Socat As Process
 
-    Public Sub New(ByVal pMotherboard As String)
+    Public Sub New(ByVal pMotherboard As String, Optional ByVal pFaults As String = "")
         Dim wFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         IO.Directory.CreateDirectory(wFolder)
         PortName = IO.Path.Combine(wFolder, "ttyDevice")
         Dim wDevice As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Device.exe")
-        Dim wStart As New ProcessStartInfo("socat", String.Format("PTY,link={0},raw,echo=0 ""EXEC:mono {1} {2}""", PortName, wDevice, pMotherboard))
+        Dim wStart As New ProcessStartInfo("socat", String.Format("PTY,link={0},raw,echo=0 ""EXEC:mono {1} {2} {3}""", PortName, wDevice, pMotherboard, pFaults))
         wStart.UseShellExecute = False
         wStart.RedirectStandardError = True
         _Socat = Process.Start(wStart)

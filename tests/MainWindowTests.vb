@@ -27,12 +27,15 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub SignInPutsTheModelsInThePlaceOfTheNews()
-        Using wForm As frmPcManager = Started()
-            SignIn(wForm, "demo", "demo123", "帳號檢驗成功!")
-            Assert.True(wForm.gbMatherboardData.Visible And wForm.gbMatherboardData.Enabled)
-            Assert.False(wForm.gbNews.Visible)
-            Assert.False(wForm.UseWaitCursor)
-        End Using
+        ' The second account's id and password hold characters that a URL reserves.
+        For Each wAccount As String() In {New String() {"demo", "demo123"}, New String() {"a&b", "c+d #e"}}
+            Using wForm As frmPcManager = Started()
+                SignIn(wForm, wAccount(0), wAccount(1), "帳號檢驗成功!")
+                Assert.True(wForm.gbMatherboardData.Visible And wForm.gbMatherboardData.Enabled)
+                Assert.False(wForm.gbNews.Visible)
+                Assert.False(wForm.UseWaitCursor)
+            End Using
+        Next
     End Sub
 
     <Fact>

@@ -31,15 +31,18 @@ Public Class RulesTests
         Assert.Equal("ABC", DataConvert.ByteToText(New Byte() {0, 65, 66, 200, 67}))
         Assert.Null(DataConvert.ByteToText(New Byte() {}))
 
-        ' The first record is the code table; records between it and the last have bytes 4 to 7
-        ' turned by the table's entry for their byte 1 and the table's XOR.
-        Dim wData(47) As Byte
+        ' The first record is the code table; records between it and the last whose byte 12 has
+        ' the bit &H10 have bytes 4 to 7 turned by the table's entry for their byte 1 and the
+        ' table's XOR.
+        Dim wData(63) As Byte
         For I As Integer = 0 To 15
             wData(I) = CByte(I + 1)
         Next
         wData(17) = &H23
         wData(28) = &H10
-        wData(44) = &H77
+        wData(33) = &H23
+        wData(44) = &H6F
+        wData(60) = &H10
         Dim wExpected() As Byte = CType(wData.Clone(), Byte())
         For I As Integer = 20 To 23
             wExpected(I) = 4 Xor 16
@@ -50,6 +53,7 @@ Public Class RulesTests
     <Fact>
     Public Sub ClientDownloadCollectionTotalsItsDownloads()
         Dim wClients As New ClientDownloadCollection
+        Assert.Equal(0, wClients.TotalPercent)
         wClients.Add("DRV", New ClientDownload With {.Percent = 100, .IsDownloaded = True, .DataLength = 1000, .RecivedLength = 1000})
         wClients.Add("DBG", New ClientDownload With {.Percent = 50, .DataLength = 500, .RecivedLength = 250})
         Assert.Equal(75, wClients.TotalPercent)

@@ -2,15 +2,21 @@
 ' port and runs this on its other end, on stdin and stdout. It reads the frames that CHx sends and
 ' answers them as CHx expects; on stderr it logs each frame it got (code, size, whether its
 ' checksum holds) and, as raw, the bytes that are no frame.
-' Usage: Device.exe motherboard-name
+' Usage: Device.exe motherboard-name [faults]
+' faults, joined by +, each kind#n or kind#* (kind: a frame code such as 42 or 52, or 900 for
+' a CH900 driver page): the n-th frame of that kind, or every one, is answered wrongly. A page is
+' refused (05), the motherboard reply has a bad checksum, a CH900 page gets 00 00 00 00 03.
 Imports System.Collections.Concurrent
 
 Module Device
 
     Private _Input As New BlockingCollection(Of Byte)
     Private _Output As IO.Stream = Console.OpenStandardOutput()
+    Private _Faults() As String = {}
+    Private _Counts As New Dictionary(Of String, Integer)
 
     Sub Main(ByVal args() As String)
+        If args.Length > 1 Then _Faults = args(1).Split("+"c)
         Dim wReader As New Threading.Thread(AddressOf ReadInput)
         wReader.IsBackground = True
         wReader.Start()
@@ -25,8 +31,11 @@ Module Device
                 Log("frame {0:X2} size {1} checksum {2}", wCode, wFrame.Count - 6, wGood)
                 Select Case wCode
                     Case &H4A, &H4C, &H87, &H89 : Send(Frame(wCode, Text.Encoding.ASCII.GetBytes("V1.00")))
-                    Case &H52 : Send(Frame(wCode, Text.Encoding.ASCII.GetBytes(args(0))))
-                    Case Else : Send(New Byte() {If(wGood, CByte(&H6), CByte(&H5))})
+                    Case &H52
+                        Dim wReply() As Byte = Frame(wCode, Text.Encoding.ASCII.GetBytes(args(0)))
+                        If Garbled("52") Then wReply(4) = wReply(4) Xor &H1
+                        Send(wReply)
+                    Case Else : Send(New Byte() {If(wGood And Not Garbled(wCode.ToString("X2")), CByte(&H6), CByte(&H5))})
                 End Select
             ElseIf wFirst = &H3 AndAlso Receive(wFrame, 1) AndAlso wFrame(1) = &H5 AndAlso Receive(wFrame, 3) Then
                 ' CH900's driver count: 03 05 0F 04, then the XOR of those four.
@@ -35,7 +44,7 @@ Module Device
             ElseIf wFirst = &H3 AndAlso wFrame.Count = 2 AndAlso wFrame(1) = &HFF AndAlso Receive(wFrame, 514) AndAlso wFrame(514) = &H4 Then
                 ' CH900's driver page: 03 FF, 512 bytes, 04, then the XOR of all before it.
                 Log("frame900 page size 512 checksum {0}", Xor8(wFrame, 0, 514) = wFrame(515))
-                Send(New Byte() {&H3, &H5, &H1, &H4, &H3})
+                Send(If(Garbled("900"), New Byte() {0, 0, 0, 0, &H3}, New Byte() {&H3, &H5, &H1, &H4, &H3}))
             Else
                 ' No frame: the bytes that follow without a pause belong with these.
                 Do While Receive(wFrame, 1)
@@ -44,6 +53,14 @@ Module Device
             End If
         Loop
     End Sub
+
+    ''' <summary>Counts a frame of pKind; True when the faults ask for this one to be answered wrongly.</summary>
+    Private Function Garbled(ByVal pKind As String) As Boolean
+        Dim wCount As Integer = 0
+        _Counts.TryGetValue(pKind, wCount)
+        _Counts(pKind) = wCount + 1
+        Return _Faults.Contains(pKind & "#" & (wCount + 1)) Or _Faults.Contains(pKind & "#*")
+    End Function
 
     Private Sub ReadInput()
         Dim wInput As IO.Stream = Console.OpenStandardInput()

@@ -1,9 +1,11 @@
-' Stand-in for the vendor's web service (see README): a small HTTP server on 127.0.0.1 that the
-' program reaches through http_proxy, so each request line carries the service's whole address.
+' Stand-in for the vendor's web service (see README): a small HTTPS server on 127.0.0.1 that the
+' program reaches through http_proxy. Each request opens a tunnel (CONNECT) to the service, and
+' TLS runs in it with the certificate given; a request that opens no tunnel gets no answer.
 ' item=LIMIT answers a listed account with its one-character limit code and any other with a
 ' refusal; item=DRV and item=DBG answer a listed account with the file of that name for the
 ' request's motherboard from the data folder.
-' Usage: Service.exe port accounts-file data-folder (accounts-file lines: id,password,limit)
+' Usage: Service.exe port accounts-file data-folder certificate.pfx
+' (accounts-file lines: id,password,limit)
 Imports System.IO
 
 Module Service
@@ -15,12 +17,22 @@ Module Service
             If wFields.Length = 3 Then wAccounts(wFields(0)) = wFields
         Next
 
+        Dim wCertificate As New Security.Cryptography.X509Certificates.X509Certificate2(args(3), "")
         Dim wListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, CInt(args(0)))
         wListener.Start()
         Do
             Using wClient As Net.Sockets.TcpClient = wListener.AcceptTcpClient()
-                Dim wStream As Net.Sockets.NetworkStream = wClient.GetStream()
+                Dim wStream As Stream = wClient.GetStream()
                 Dim wReader As New StreamReader(wStream, Text.Encoding.ASCII)
+                If Not wReader.ReadLine().StartsWith("CONNECT ") Then Continue Do
+                Do Until wReader.ReadLine() = ""
+                Loop
+                Dim wTunnel() As Byte = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
+                wStream.Write(wTunnel, 0, wTunnel.Length)
+                Dim wSsl As New Net.Security.SslStream(wStream)
+                wSsl.AuthenticateAsServer(wCertificate)
+                wStream = wSsl
+                wReader = New StreamReader(wStream, Text.Encoding.ASCII)
                 Dim wTarget As String = wReader.ReadLine().Split(" "c)(1)
                 Do Until wReader.ReadLine() = ""
                 Loop

@@ -129,7 +129,7 @@ Public Class CHx
         Return Nothing
     End Function
 
-    Public Function ReadMotherboardInfo() As Byte()
+    Public Function ReadMotherboardInfo(Optional ByVal pTimes As Int16 = 5) As Byte()
         Dim mQueue As New Queue
         Dim CMD_GET_INFO() As Byte = {&H2, &H52, &H0, &H0, &HAD, &H3}
         Try
@@ -153,8 +153,9 @@ Public Class CHx
                 Next
                 Array.ConstrainedCopy(tmp2, 5, tmp, 0, tmp.Length)
                 ' A reply is accepted only when CheckSum over it, from index 1, comes to &HFF.
+                ' Otherwise it is asked for again, up to pTimes in all.
                 If DataConvert.CheckSum(tmp2, 1, tmp2.Length - 2) <> &HFF Then
-                    ReadMotherboardInfo()
+                    If pTimes > 1 Then Return ReadMotherboardInfo(pTimes - 1)
                 Else
                     Return tmp
                 End If
@@ -332,9 +333,10 @@ Public Class CHx
             Case DataItem.Dbg
                 tmp = Me.m_Dbg
                 If pType = "CH920" Or pType = "CH885" Or pType = "CH880" Or pType = "CH900" Then
+                    tmp = tmp.Clone()
                     For ix As Int16 = 9 To 15
-                        ' The XOR is applied in place to the array held by Dbg, so a second Write
-                        ' of Dbg puts the original bytes back. Dbg must be at least 16 bytes long.
+                        ' The XOR is applied to a copy, so Dbg keeps its bytes for a second Write.
+                        ' Dbg must be at least 16 bytes long.
                         tmp(ix) = tmp(ix) Xor &H53
                     Next
                 End If
@@ -489,14 +491,15 @@ Public Class CHx
         Catch ex As Exception
             Return False
         Finally
-            ' Pages go out in order through recursion from Finally, one stack level per page. The
-            ' port is opened at page 0 and closed after the last page.
-            If pIndex = DataArrayList.Count - 1 Then
+            ' Pages go out in order through recursion from Finally, one stack level per page, and
+            ' a page's result holds only when every later page succeeds too. The port is opened at
+            ' page 0 and closed after the last page or after the first page that fails.
+            If pIndex = DataArrayList.Count - 1 Or Not SendWriteDataCommand Then
                 Me.Close()
             Else
                 RaiseEvent Writing(pItem, pIndex, DataArrayList.Count)
                 pIndex += 1
-                SendWriteDataCommand(pItem, pIndex)
+                SendWriteDataCommand = SendWriteDataCommand(pItem, pIndex)
             End If
 
         End Try
@@ -543,13 +546,9 @@ Public Class CHx
                 mQueue.Enqueue(Me.ReadByte)
                 ' Each page answer is taken as exactly five bytes and compared with pResult.
                 If mQueue.Count = 5 Then
-                    Result = False
+                    Result = True
                     For ResultCount = 0 To pResult.GetUpperBound(0) Step 1
-                        If mQueue.Dequeue = pResult(ResultCount) Then
-                            Result = True
-                        Else
-                            Result = False
-                        End If
+                        If mQueue.Dequeue <> pResult(ResultCount) Then Result = False
                     Next
                     RaiseEvent Writing(pItem, pIndex, DataArrayList_900.Count)
 
@@ -559,11 +558,12 @@ Public Class CHx
         Catch ex As Exception
             Return False
         Finally
-            If pIndex = DataArrayList_900.Count - 1 Then
+            ' As in SendWriteDataCommand, a failed page ends the write and fails the pages before.
+            If pIndex = DataArrayList_900.Count - 1 Or Not SendWriteDataCommand_900 Then
                 Me.Close()
             Else
                 pIndex += 1
-                SendWriteDataCommand_900(pItem, pIndex, pResult)
+                SendWriteDataCommand_900 = SendWriteDataCommand_900(pItem, pIndex, pResult)
             End If
 
         End Try

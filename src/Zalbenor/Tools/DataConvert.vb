@@ -10,7 +10,7 @@ Public Class DataConvert
         For nCnt As Integer = 1 To rtnDataByte.Length / 16 - 1
             Dim DataTemp(15) As Byte
             Array.ConstrainedCopy(pDataByte, nCnt * 16, DataTemp, 0, 16)
-            If (DataTemp(12) & 16) And (nCnt < (rtnDataByte.Length / 16 - 1)) Then
+            If (DataTemp(12) And 16) And (nCnt < (rtnDataByte.Length / 16 - 1)) Then
                 Dim DataResult As Byte = CodeTable(DataTemp(1) Mod 16) Xor CodeResult
                 For nCnt2 As Int16 = 4 To 7
                     DataTemp(nCnt2) = DataTemp(nCnt2) Xor DataResult

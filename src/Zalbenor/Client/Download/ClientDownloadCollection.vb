@@ -10,7 +10,7 @@ Public Class ClientDownloadCollection
                 Dim dl As ClientDownload = Me(okey)
                 rtnPercent += dl.Percent
             Next
-            rtnPercent = rtnPercent / (Me.Count * 100) * 100
+            If Me.Count > 0 Then rtnPercent = rtnPercent / (Me.Count * 100) * 100
             Return rtnPercent
         End Get
     End Property
