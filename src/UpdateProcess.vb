@@ -278,7 +278,7 @@ Public Class UpdateProcess
     Private Sub Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         ' Reports the current index first, so the first tick shows the starting index before it
         ' advances.
-        _CHx_Wirtting("DBG", DataCurrentIndex, DataTotalSize)
+        ReportWriting("DBG", DataCurrentIndex, DataTotalSize)
 
         DataCurrentIndex += 1
     End Sub
@@ -286,7 +286,7 @@ Public Class UpdateProcess
 
 #Region "CHx Process"
 
-    Private Sub _CHx_Wirtting(ByVal pDataSource As String, ByVal pCurrentSize As Long, ByVal pTotalSize As Long)
+    Private Sub ReportWriting(ByVal pDataSource As String, ByVal pCurrentSize As Long, ByVal pTotalSize As Long)
         ' The assignment rounds to Integer. For example, 1 of 3 gives 33.33, which becomes 33.
         Dim wPercent As Integer = pCurrentSize / pTotalSize * 100
         Dim wWorkString As String = ""
@@ -307,7 +307,7 @@ Public Class UpdateProcess
     End Sub
 
     Private Sub _CHx_Writing(ByVal pItem As Zalbenor.Communications.DataItem, ByVal pWritedBytes As Long, ByVal pTotalBytes As Long) Handles _CHx.Writing
-        _CHx_Wirtting(pItem.ToString, pWritedBytes, pTotalBytes)
+        ReportWriting(pItem.ToString, pWritedBytes, pTotalBytes)
     End Sub
 
 

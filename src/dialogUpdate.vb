@@ -49,7 +49,7 @@ Public Class dialogUpdate
     _UpdateProcess.Start()
   End Sub
 
-  Private Sub Updateg_SearchPort(ByVal pPortName As String) Handles _UpdateProcess.SearchPort
+  Private Sub _UpdateProcess_SearchPort(ByVal pPortName As String) Handles _UpdateProcess.SearchPort
     DisplayPort(pPortName)
   End Sub
 
@@ -80,8 +80,8 @@ Public Class dialogUpdate
     ' thread. If the form's handle does not exist, BeginInvoke throws and the update is silently
     ' dropped.
     Try
-      Dim Delegate_DisplayPort As New Delegate_DisplayPort(AddressOf XDisplayPort)
-      Me.BeginInvoke(Delegate_DisplayPort, New Object() {pPortName})
+      Dim myDelegate As New Delegate_DisplayPort(AddressOf XDisplayPort)
+      Me.BeginInvoke(myDelegate, New Object() {pPortName})
     Catch ex As Exception
     End Try
   End Sub
@@ -93,8 +93,8 @@ Public Class dialogUpdate
 
   Private Sub DisplayPercent(ByVal pPercent As Int16)
     Try
-      Dim Delegate_DisplayPercent As New Delegate_DisplayPercent(AddressOf XDisplayPercent)
-      Me.BeginInvoke(Delegate_DisplayPercent, New Object() {pPercent})
+      Dim myDelegate As New Delegate_DisplayPercent(AddressOf XDisplayPercent)
+      Me.BeginInvoke(myDelegate, New Object() {pPercent})
     Catch ex As Exception
     End Try
   End Sub
@@ -110,8 +110,8 @@ Public Class dialogUpdate
 
   Private Sub DisplayWorking()
     Try
-      Dim Delegate_DisplayWorking As New Delegate_DisplayWorking(AddressOf XDisplayWorking)
-      Me.BeginInvoke(Delegate_DisplayWorking)
+      Dim myDelegate As New Delegate_DisplayWorking(AddressOf XDisplayWorking)
+      Me.BeginInvoke(myDelegate)
     Catch ex As Exception
     End Try
   End Sub
@@ -123,8 +123,8 @@ Public Class dialogUpdate
 
   Private Sub DisplayComplite(ByVal pMessage As String)
     Try
-      Dim Delegate_DisplayComplite As New Delegate_DisplayComplite(AddressOf XDisplayComplite)
-      Me.BeginInvoke(Delegate_DisplayComplite, New Object() {pMessage})
+      Dim myDelegate As New Delegate_DisplayComplite(AddressOf XDisplayComplite)
+      Me.BeginInvoke(myDelegate, New Object() {pMessage})
     Catch ex As Exception
     End Try
 
@@ -161,8 +161,8 @@ Public Class dialogUpdate
 
   Private Sub DisplayStatus(ByVal pStatus As String)
     Try
-      Dim Delegate_DisplayStatus As New Delegate_DisplayStatus(AddressOf XDisplayStatus)
-      Me.BeginInvoke(Delegate_DisplayStatus, New Object() {pStatus})
+      Dim myDelegate As New Delegate_DisplayStatus(AddressOf XDisplayStatus)
+      Me.BeginInvoke(myDelegate, New Object() {pStatus})
     Catch ex As Exception
     End Try
 

@@ -116,7 +116,7 @@ Public Class frmPcManager
 #Region "_Login"
 
 #Region "Event Report"
-    Private Sub _Login_WorkComplite() Handles _Login.CheckComplite
+    Private Sub _Login_CheckComplite() Handles _Login.CheckComplite
         DisplayCheckComplite()
     End Sub
 

@@ -174,12 +174,12 @@ Public Class CHx
         Dim bIniCount() As Byte = {&H2, pTitleCode, &H0, &H4, &HFF, &HFF, &HFF, &HFF, &HFF, &H3}
 
         Dim strCountData As String = pLength.ToString("X8")
-        Dim zFlag As Integer = 0
+        Dim intChar As Integer = 0
         For intI As Integer = 5 To 8
             ' The length goes out big-endian in bytes 5 to 8. 1300 is "00000514", giving 00 00 05
             ' 14. Bytes 2 and 3 (00 04) give the four-byte payload size.
-            bIniCount(intI) = Byte.Parse(strCountData.Chars(zFlag) & strCountData.Chars(zFlag + 1), System.Globalization.NumberStyles.AllowHexSpecifier)
-            zFlag = zFlag + 2
+            bIniCount(intI) = Byte.Parse(strCountData.Chars(intChar) & strCountData.Chars(intChar + 1), System.Globalization.NumberStyles.AllowHexSpecifier)
+            intChar = intChar + 2
         Next
 
         bIniCount(4) = DataConvert.CheckSum(bIniCount, 1, bIniCount.Length - 2)
