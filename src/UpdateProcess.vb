@@ -316,7 +316,6 @@ Public Class UpdateProcess
 #Region "Clients"
 
     Private Sub _Client_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs) Handles _Client.DownloadProgressChanged
-        Dim wClient As Zalbenor.Client.Download.ClientDownload = CType(sender, Zalbenor.Client.Download.ClientDownload)
     End Sub
 
 #End Region

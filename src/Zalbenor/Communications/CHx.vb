@@ -262,7 +262,6 @@ Public Class CHx
                 End Select
             End If
         Next
-        Return
     End Sub
 
     Private Function GetDrvCommand_900() As Byte()
@@ -271,7 +270,7 @@ Public Class CHx
         bIniCount(1) = &H5
         bIniCount(2) = &HF
         bIniCount(3) = &H4
-        bIniCount(5 - 1) = &HFF
+        bIniCount(4) = &HFF
 
         ' Unlike the other commands, this checksum starts at index 0.
         bIniCount(4) = DataConvert.CheckSum(bIniCount, 0, bIniCount.Length - 2)
@@ -437,7 +436,6 @@ Public Class CHx
         Catch ex As Exception
             RaiseEvent WriteError(pItem, ex)
             Write = ex.Message
-        Finally
         End Try
     End Function
 
@@ -547,7 +545,7 @@ Public Class CHx
                 ' Each page answer is taken as exactly five bytes and compared with pResult.
                 If mQueue.Count = 5 Then
                     Result = True
-                    For ResultCount = 0 To pResult.GetUpperBound(0) Step 1
+                    For ResultCount = 0 To pResult.GetUpperBound(0)
                         If mQueue.Dequeue <> pResult(ResultCount) Then Result = False
                     Next
                     RaiseEvent Writing(pItem, pIndex, DataArrayList_900.Count)

@@ -31,14 +31,12 @@ Public Class DataConvert
     Public Shared Function ByteToText(ByVal pBuffer() As Byte, Optional ByVal pDefaultValue As Byte = &HFF) As String
         If pBuffer Is Nothing Then Return Nothing
         If pBuffer.Length < 1 Then Return Nothing
-        Dim tmpBuffer(pBuffer.Length - 1) As Byte
-        pBuffer.CopyTo(tmpBuffer, 0)
         Dim resultBuffer As New System.Text.StringBuilder
-        For n As Integer = 0 To tmpBuffer.GetUpperBound(0)
+        For n As Integer = 0 To pBuffer.GetUpperBound(0)
 
-            Select Case tmpBuffer(n)
+            Select Case pBuffer(n)
                 Case 1 To 128
-                    resultBuffer.Append(Chr(tmpBuffer(n)))
+                    resultBuffer.Append(Chr(pBuffer(n)))
             End Select
         Next
 
@@ -46,9 +44,7 @@ Public Class DataConvert
 
     End Function
     Public Shared Function GetBytes(Optional ByVal pLength As Int32 = 256, Optional ByVal pDefaultValue As Byte = &HFF) As Byte()
-        Dim rtnLength As Int32
         Dim rtnBuffer(pLength - 1) As Byte
-        rtnLength = 0
         For n As Integer = 0 To rtnBuffer.GetUpperBound(0)
             rtnBuffer(n) = pDefaultValue
         Next
