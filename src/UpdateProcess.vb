@@ -26,7 +26,7 @@ Public Class UpdateProcess
 
     Private Motherboard As String
     Private DownloadItem As String
-    Private Timer As System.Timers.Timer
+    Private FlashTimer As System.Timers.Timer
     Private DataTotalSize As Integer
     Private DataCurrentIndex As Integer
     Private Crash As Boolean
@@ -137,8 +137,8 @@ Public Class UpdateProcess
         _WorkTimer = New WorkTimer
         _Clients = New Zalbenor.Client.Download.ClientDownloadCollection
         _DownloadTimer = New System.Timers.Timer(200)
-        Timer = New System.Timers.Timer(500)
-        AddHandler Timer.Elapsed, AddressOf Timer_Elapsed
+        FlashTimer = New System.Timers.Timer(500)
+        AddHandler FlashTimer.Elapsed, AddressOf FlashTimer_Elapsed
     End Sub
 
     ''' <summary>Runs the update once, off the UI thread.</summary>
@@ -195,9 +195,9 @@ Public Class UpdateProcess
                 DataTotalSize = wDbg.Length \ 5760 + 1
                 Crash = False
                 Dim wProcess As Process = Process.Start(String.Format("{0}\{1}", wFolder, "SiRFFlashCL.exe"), String.Format("""{0}"" ""{1}""", PortName, wFile))
-                Timer.Start()
+                FlashTimer.Start()
                 wProcess.WaitForExit()
-                Timer.Stop()
+                FlashTimer.Stop()
                 If wProcess.ExitCode <> 0 Then Crash = True
                 If Crash Then Throw New Exception(My.Resources.MSG_WriteFail)
             Else
@@ -275,7 +275,7 @@ Public Class UpdateProcess
     End Sub
 
 
-    Private Sub Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+    Private Sub FlashTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         ' Reports the current index first, so the first tick shows the starting index before it
         ' advances.
         ReportWriting("DBG", DataCurrentIndex, DataTotalSize)

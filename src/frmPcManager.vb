@@ -41,7 +41,7 @@ Public Class frmPcManager
         wThread.Start()
     End Sub
 
-    Private Sub btnCH920_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCH1000.Click, btnCH900.Click, btnCH885.Click, btnCH950.Click, btnCH1010.Click, btnCH925.Click, btnCH940.Click, btnCH880.Click, btnCH600.Click, btnCH550.Click, btnCH505.Click, btnCH920.Click
+    Private Sub btnCH_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCH1000.Click, btnCH900.Click, btnCH885.Click, btnCH950.Click, btnCH1010.Click, btnCH925.Click, btnCH940.Click, btnCH880.Click, btnCH600.Click, btnCH550.Click, btnCH505.Click, btnCH920.Click
         ' Tag holds the model number: btnCH925 sends "925" though its caption reads "925AB".
         StartUpdate(sender.Tag)
     End Sub
