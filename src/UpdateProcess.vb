@@ -184,7 +184,7 @@ Public Class UpdateProcess
 
             If wIsGPSII Then
                 GPSFlash()
-                Dim wFolder As String = String.Format("{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Resources.TXT_Title)
+                Dim wFolder As String = FlashFolder
                 Dim wFile As String = String.Format("{0}\{1}.bin", wFolder, SelectMotherboard)
                 Dim wStream As New FileStream(wFile, FileMode.Open, FileAccess.Write)
                 wStream.Write(wDbg, 0, wDbg.Length)
@@ -216,11 +216,18 @@ Public Class UpdateProcess
         End Try
     End Sub
 
+    ''' <summary>The hidden folder where GPSFlash puts the flash tool and the data it sends.</summary>
+    Private ReadOnly Property FlashFolder() As String
+        Get
+            Return String.Format("{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Resources.TXT_Title)
+        End Get
+    End Property
+
     Private Sub GPSFlash()
         Dim wStream As FileStream = Nothing
         Dim wStreamWriter As StreamWriter = Nothing
         Try
-            Dim wFolder As String = String.Format("{0}\{1}", Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), My.Resources.TXT_Title)
+            Dim wFolder As String = FlashFolder
             Dim wDirInfo As New IO.DirectoryInfo(wFolder)
 
             If wDirInfo.Exists Then
